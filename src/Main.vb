@@ -323,7 +323,7 @@ Public Class Main
         For lngCursor = 0 To dtbCsv.Rows.Count - 1
             'SD行データ取得
             Dim lngWk As Long
-            Dim drwSdRow As DataRow = dtbCsv(lngCursor)
+            Dim drwSdRow As DataRow = dtbCsv.Rows(lngCursor)
 
             strSdId = drwSdRow.Item(ClsCommon.SDId.Name)
             lngWk = strSdId.Length
@@ -516,9 +516,9 @@ Public Class Main
 
         For lngCursor = 0 To (dtbGisMember.Rows.Count - 1)
             '会員マスタに該当IDがあるか
-            If CStr(dtbGisMember(lngCursor).Item(ClsCommon.GMId.Name).PadLeft(16, "0")).Equals(strId) Then
+            If CStr(dtbGisMember.Rows(lngCursor).Item(ClsCommon.GMId.Name).PadLeft(16, "0")).Equals(strId) Then
                 blnResult = True
-                strGisId = dtbGisMember(lngCursor).Item(ClsCommon.GMId.Name)
+                strGisId = dtbGisMember.Rows(lngCursor).Item(ClsCommon.GMId.Name)
                 Exit For
             End If
         Next
@@ -557,7 +557,7 @@ Public Class Main
 
         For lngCursor = 0 To (dtbGisMeasure.Rows.Count - 1)
             '測定データに該当日時があるか
-            If dtbGisMeasure(lngCursor).Item(ClsCommon.GIMDate.Name).Equals(strExistsMeasuredDate) AndAlso dtbGisMeasure(lngCursor).Item(ClsCommon.GIMTime.Name).Equals(strExistsMeasuredTime) Then
+            If dtbGisMeasure.Rows(lngCursor).Item(ClsCommon.GIMDate.Name).Equals(strExistsMeasuredDate) AndAlso dtbGisMeasure.Rows(lngCursor).Item(ClsCommon.GIMTime.Name).Equals(strExistsMeasuredTime) Then
                 blnResult = True
                 Exit For
             End If

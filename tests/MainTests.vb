@@ -1,0 +1,147 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text
+Imports Xunit
+
+''' <summary>
+''' The program's jobs, run through Main and Common on temp copies of the stand-in data files
+''' </summary>
+Public Class MainTests
+    Implements IDisposable
+
+    Private Shared ReadOnly DataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+    Private Shared ReadOnly ShiftJis As Encoding = Encoding.GetEncoding(932)
+    Private Shared ReadOnly Header As String = File.ReadAllText(Path.Combine(DataFolder, "header.csv"), ShiftJis).TrimEnd()
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private ReadOnly Form As New Main
+    Private ReadOnly Common As Common = Form.ClsCommon
+
+    Public Sub New()
+        Directory.CreateDirectory(Folder)
+        Common.GIMemberFile = CopyData("KAIIN.dat")
+        Common.GIMeasureFile = CopyData("SOKUTEI.dat")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.Dispose()
+        Directory.Delete(Folder, True)
+    End Sub
+
+    Private Function CopyData(name As String) As String
+        Dim strFile As String = Path.Combine(Folder, name)
+        File.Copy(Path.Combine(DataFolder, name), strFile)
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' One SD row: each field holds its column number, but the ID, the measured date and time and 体脂肪率
+    ''' </summary>
+    Private Function Row(id As String, time As String, Optional fatPer As String = "20.5") As String
+        Dim fields() As String = Header.Split(","c).Select(Function(name, i) i.ToString).ToArray
+        fields(Common.SDId.No) = id
+        fields(Common.SDMDate.No) = "2025/01/01"
+        fields(Common.SDMTime.No) = time
+        fields(Common.SDFatPer.No) = fatPer
+        Return String.Join(",", fields)
+    End Function
+
+    Private Function WriteCsv(name As String, header As String, ParamArray rows() As String) As String
+        Dim strFile As String = Path.Combine(Folder, name)
+        File.WriteAllLines(strFile, {header}.Concat(rows), ShiftJis)
+        Return strFile
+    End Function
+
+    Private Function CallPrivate(name As String, ParamArray args() As Object) As Object
+        Return GetType(Main).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, args)
+    End Function
+
+    ''' <summary>
+    ''' What ExecProcFile and ExecProcFolder do with each file once the dialog has named it
+    ''' </summary>
+    Private Function Import(strFile As String) As Boolean
+        Dim lngHeader As Long
+        Dim dtbCsv As DataTable = Common.ReadCsvFile(strFile, lngHeader)
+        Assert.Equal(177L, lngHeader)
+        Return CallPrivate("ExecProcSDData", dtbCsv)
+    End Function
+
+    <Fact>
+    Public Sub StartShowsVersionWithProgressHidden()
+        Form.Show()
+
+        Assert.Equal("ver 1.2.2", Form.Controls("lblVersion").Text)
+        Assert.False(Form.Controls("grpProc").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ImportFileStoresMembersAndMeasurements()
+        Dim strFile As String = WriteCsv("sd.csv", Header,
+            Row("1001", "06:00"), Row("1001", "07:00"), Row("2002", "06:00"), Row("0", "08:00"), Row("3003", "09:00", ""))
+
+        Assert.True(Import(strFile))
+
+        Assert.Equal(3L, Form.LngProcSuccessNum)
+        Dim members As DataTable = Common.GetMemberData("", Common.GMId.Name)
+        Assert.Equal({"0000000000001001", "0000000000002002"}, members.Rows.Cast(Of DataRow).Select(Function(r) r(Common.GMId.Name)))
+        Assert.Equal(Common.SDHeight.No.ToString, members.Rows(0)(Common.GMHeight.Name))
+        Dim measures As DataTable = Common.GetMeasureData("", Common.GIId.Name & ", " & Common.GIMTime.Name)
+        Assert.Equal({"06:00", "07:00", "06:00"}, measures.Rows.Cast(Of DataRow).Select(Function(r) r(Common.GIMTime.Name)))
+        Dim measure As DataRow = measures.Rows(1)
+        Assert.Equal("0000000000001001", measure(Common.GIId.Name))
+        Assert.Equal("2025/01/01", measure(Common.GIMDate.Name))
+        Assert.Equal("20.5", measure(Common.GIFatPer.Name))
+        Assert.Equal(Common.SDWeight.No.ToString, measure(Common.GIWeight.Name))
+        Assert.Equal(Common.SDBodyType2.No.ToString, measure(Common.GIBodyType2.Name))
+    End Sub
+
+    <Fact>
+    Public Sub ImportFolderStoresADateTimeOnce()
+        Dim strFirst As String = WriteCsv("a.csv", Header, Row("1001", "06:00"))
+        Dim strSecond As String = WriteCsv("b.csv", Header, Row("1001", "06:00"), Row("1001", "07:00"))
+
+        Assert.True(Import(strFirst))
+        Assert.True(Import(strSecond))
+
+        Assert.Equal(2L, Form.LngProcSuccessNum)
+        Dim measures As DataTable = Common.GetMeasureData("", Common.GIMTime.Name)
+        Assert.Equal({"06:00", "07:00"}, measures.Rows.Cast(Of DataRow).Select(Function(r) r(Common.GIMTime.Name)))
+    End Sub
+
+    <Fact>
+    Public Sub EndClosesTheWindow()
+        Form.Show()
+
+        CType(Form.Controls("btnEnd"), Windows.Forms.Button).PerformClick()
+
+        Assert.True(Form.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub HeaderOfNoSDLayoutIsNot177Columns()
+        Dim lngHeader As Long
+        Common.ReadCsvFile(WriteCsv("other.csv", "ID,測定日,測定時刻", "1001,2025/01/01,06:00"), lngHeader)
+
+        Assert.Equal(3L, lngHeader)
+    End Sub
+
+    <Fact>
+    Public Sub GuestRowsOnlyAreNotImportable()
+        Dim strFile As String = WriteCsv("guest.csv", Header, Row("0", "06:00"), Row("0000000000000000", "07:00"))
+
+        Assert.False(Import(strFile))
+
+        Assert.Equal("登録可能な体組成測定データが存在しません。", Form.StrErrMessage)
+        Assert.Equal(0, Common.GetMeasureData("").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DataFilesMustBothExist()
+        Assert.True(Common.isExistGisFile())
+
+        File.Delete(Common.GIMemberFile)
+
+        Assert.False(Common.isExistGisFile())
+    End Sub
+
+End Class
