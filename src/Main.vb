@@ -705,7 +705,7 @@ Public Class Main
 
         Try
 
-            For lngCursorModify = 1 To Me.AryModifyIdCount.Count - 1
+            For lngCursorModify = 0 To Me.AryModifyIdCount.Count - 1
                 If Me.AryModifyIdCount(lngCursorModify) > 999 Then
                     'idカラムの文字列をcount分行う
                     strIdModify = Me.AryModifyId(lngCursorModify)
@@ -719,7 +719,7 @@ Public Class Main
                     dtbMeasure = ClsCommon.GetMeasureData(strCndGisId, strKey)
                     'ディレクティブEd
 
-                    For lngCursorMeasured = 0 To indexArray - 1
+                    For lngCursorMeasured = 1 To indexArray
                         'データ行数を超えないか
                         If (lngLimit + lngCursorMeasured) < dtbMeasure.Rows.Count Then
                             strDateModify = dtbMeasure.Rows(lngLimit + lngCursorMeasured).Item(ClsCommon.GIMDate.No)

@@ -144,4 +144,26 @@ Public Class MainTests
         Assert.False(Common.isExistGisFile())
     End Sub
 
+    <Fact>
+    Public Sub OverMeasureDataKeepsThe999Newest()
+        Dim strId As String = "0000000000007777"
+        Dim measure As DataRow = Common.CreateMeasureTable().NewRow
+        Dim start As New DateTime(2025, 1, 1, 6, 0, 0)
+        For i As Integer = 0 To 1000
+            measure(Common.GIId.No) = strId
+            measure(Common.GIMDate.No) = start.AddHours(i).ToString("yyyy/MM/dd")
+            measure(Common.GIMTime.No) = start.AddHours(i).ToString("HH:mm")
+            Common.InsertMeasure(measure)
+        Next
+        Form.AryModifyId.Add(strId)
+        Form.AryModifyIdCount.Add(1001)
+
+        Assert.True(CallPrivate("DeleteOverMeasureData"))
+
+        Dim measures As DataTable = Common.GetMeasureData("", Common.GIMDate.Name & ", " & Common.GIMTime.Name)
+        Assert.Equal(999, measures.Rows.Count)
+        Assert.Equal("08:00", measures.Rows(0)(Common.GIMTime.Name))
+        Assert.Equal(start.AddHours(1000).ToString("yyyy/MM/dd HH:mm"), measures.Rows(998)(Common.GIMDate.Name) & " " & measures.Rows(998)(Common.GIMTime.Name))
+    End Sub
+
 End Class
