@@ -1124,7 +1124,7 @@ Public Class Common
                         Dim BmrKcIdx As Int32 = 0
                         For Each clmName As String In strClmArray
                             Dim clmModifyName As String = clmName
-                            If SDBmrKc.Name.Contains(clmName) Then
+                            If clmName <> String.Empty AndAlso SDBmrKc.Name.Contains(clmName) Then
                                 If BmrKcIdx = 0 Then
                                     clmModifyName = SDBmrKc.Name
                                 Else
@@ -1214,7 +1214,7 @@ Public Class Common
 
                 If (partialStr.StartsWith("""") AndAlso
                     partialStr.EndsWith("""")) Then
-                    partialStr = partialStr.Substring(1, partialStr.Length - 2)
+                    partialStr = partialStr.Substring(1, partialStr.Length - 2).Replace("""""", """")
                 End If
                 listStr.Add(partialStr)
 
@@ -1237,7 +1237,7 @@ Public Class Common
 
             If (partialStr.StartsWith("""") AndAlso
                 partialStr.EndsWith("""")) Then
-                partialStr = partialStr.Substring(1, partialStr.Length - 2)
+                partialStr = partialStr.Substring(1, partialStr.Length - 2).Replace("""""", """")
             End If
             listStr.Add(partialStr)
         End If
@@ -1404,13 +1404,13 @@ Public Class Common
             Next
             ret = True
         Finally
+            If sw IsNot Nothing Then sw.Close()
             If tmpfile <> String.Empty Then
                 If ret = False Then
                     System.IO.File.Copy(tmpfile, strFileName, True)
                 End If
                 DeleteFile(tmpfile)
             End If
-            If sw IsNot Nothing Then sw.Close()
         End Try
         Return ret
     End Function

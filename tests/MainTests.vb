@@ -166,4 +166,19 @@ Public Class MainTests
         Assert.Equal(start.AddHours(1000).ToString("yyyy/MM/dd HH:mm"), measures.Rows(998)(Common.GIMDate.Name) & " " & measures.Rows(998)(Common.GIMTime.Name))
     End Sub
 
+    <Fact>
+    Public Sub FailedRewriteLeavesTheMeasureFileAsItWas()
+        Dim measure As DataRow = Common.CreateMeasureTable().NewRow
+        measure(Common.GIId.No) = "0000000000007777"
+        Common.InsertMeasure(measure)
+        Dim before() As Byte = File.ReadAllBytes(Common.GIMeasureFile)
+        Dim dtbMeasure As DataTable = Common.GetMeasureData("")
+        dtbMeasure.AcceptChanges()
+        dtbMeasure.Rows(0).Delete()
+
+        Assert.Throws(Of DeletedRowInaccessibleException)(Function() Common.WriteOverCryptFile(dtbMeasure, Common.GIMeasureFile))
+
+        Assert.Equal(before, File.ReadAllBytes(Common.GIMeasureFile))
+    End Sub
+
 End Class
