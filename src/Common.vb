@@ -537,25 +537,6 @@ Public Class Common
     Public Const GIClmCount As Long = 201                                                                 '項目増加によるカラム数修正 2020/11/28 Add
 #End Region
 
-    Private Function GetVirtualStorePath() As String
-        Dim dataPath As String = String.Empty
-        Dim letterPartOfPath As String = String.Empty
-        Dim programFilesPath As String = String.Empty
-        Dim partialPath As String = String.Empty
-        Dim appPath As String = String.Empty
-        appPath = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-        programFilesPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
-
-        Dim pathIdx As Integer = Application.StartupPath.IndexOf(programFilesPath)
-        If 0 <= pathIdx Then
-            partialPath = Application.StartupPath.Substring(pathIdx + programFilesPath.Length + 1)
-            letterPartOfPath = System.IO.Path.Combine(System.IO.Path.GetFileName(programFilesPath), partialPath)
-            dataPath = System.IO.Path.Combine(appPath, System.IO.Path.Combine("VirtualStore", letterPartOfPath))
-        End If
-
-        Return dataPath
-    End Function
-
     Public ReadOnly Property DataFolderName() As String
         Get
             Return "DATA"
@@ -608,12 +589,6 @@ Public Class Common
     Private Function CreateMemberData() As DataTable
         Dim dtbSokutei As New DataTable
         Dim dtbFromFile As New DataTable
-
-        Dim strSokuteiFile As String = System.IO.Path.Combine("DATA", "KAIIN.txt")
-
-        Dim strFullFilePath As String = System.IO.Path.Combine(GetVirtualStorePath, strSokuteiFile)
-
-        Dim objFS As New Scripting.FileSystemObject
 
         '会員ファイル生成（フィールドを作成しスキーマを生成しておく）
         dtbSokutei.CaseSensitive = True
@@ -925,12 +900,6 @@ Public Class Common
         Dim dtbSokutei As New DataTable
         Dim dtbFromFile As New DataTable
 
-        Dim strSokuteiFile As String = System.IO.Path.Combine("DATA", "SOKUTEI.txt")
-
-        Dim strFullFilePath As String = System.IO.Path.Combine(GetVirtualStorePath, strSokuteiFile)
-
-        Dim objFS As New Scripting.FileSystemObject
-
         '測定値ファイル生成（フィールドを作成しスキーマを生成しておく）
         dtbSokutei = CreateMeasureTable()
 
@@ -979,8 +948,6 @@ Public Class Common
     ''' <returns>処理可否</returns>
     ''' <remarks></remarks>
     Public Function InsertMeasure(ByVal drwData As DataRow) As Boolean
-        Dim dtbSokutei As New DataTable
-
         'Get In Shapeの測定データを書き込む
         Return WriteAddCryptFile(drwData, GIMeasureFile)
 

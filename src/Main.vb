@@ -1,6 +1,5 @@
 Imports System.Globalization
 Imports System.IO
-Imports Scripting
 
 Public Class Main
 
@@ -207,7 +206,6 @@ Public Class Main
     ''' <remarks></remarks>
     Private Sub ExecProcFile()
         Dim ofd As New OpenFileDialog
-        Dim fso As New FileSystemObjectClass
         Dim lngHeader As Long = 0
         Dim dtbCsv As DataTable
 
@@ -507,11 +505,9 @@ Public Class Main
     Private Function IsExistGisMemberId(strId As String, dtbGisMember As DataTable, ByRef strGisId As String) As Boolean
         Dim blnResult As Boolean
         Dim lngCursor As Long
-        Dim strSql As String
 
         blnResult = False
         lngCursor = 0
-        strSql = String.Empty
         strGisId = strId
 
         For lngCursor = 0 To (dtbGisMember.Rows.Count - 1)
