@@ -994,8 +994,8 @@ Public Class Common
     '*************************************************************************************************
 #Region "共通SUB"
 
-    Private HeaderTextMC780A As Text.RegularExpressions.Regex = New Lazy(Of Text.RegularExpressions.Regex)(
-        Function() New Text.RegularExpressions.Regex(
+    Private HeaderTextMC780A As Text.RegularExpressions.Regex =
+        New Text.RegularExpressions.Regex(
             String.Join(",", {
                 SDModel, SDId, SDStatus, SDMDate, SDMTime, SDBodyType, SDGender, SDAge, SDHeight, SDTare, SDWeight, SDFatPer, SDFatMass, SDFfm,
                 SDMuscleMass, SDMuscleScore, SDBoneMass, SDTbwMass, SDTbwPer, SDIcw, SDEcw, SDEcwPer, SDBmi, SDStdWeight, SDObesity, SDStdFatPer, SDStdMuscleMass, SDVfr, SDLegPoint, SDBmrKc, SDBmrKj, SDBmrLevel, SDMetaAge, SDBalArm, SDBalLeg, SDAthPoint, SDGoalFatPer, SDGoalWeight, $"({SDGoalFatMass.Name}|{SDGoalFatMassMC780AN.Name})", SDGoalDifFatMass,
@@ -1010,9 +1010,9 @@ Public Class Common
                 SDBlgR1, SDBlgX1, SDBlgR5, SDBlgX5, SDBlgR50, SDBlgX50, SDBlgR250, SDBlgX250, SDBlgR500, SDBlgX500, SDBlgR1000, SDBlgX1000,
                 SDLbdPhase, SDRlgPhase, SDLlgPhase, SDRamPhase, SDLamPhase, SDBlgPhase, SDCheckSum,
                 SDUserName, SDGsOn, SDDummy1, SDDummy2, SDDummy3, SDDummy4, SDDummy5
-            }.Select(Function(c) If(TypeOf c Is String, c, Text.RegularExpressions.Regex.Escape(c.Name))).ToArray))).Value
-    Private HeaderTextMC780AN As Text.RegularExpressions.Regex = New Lazy(Of Text.RegularExpressions.Regex)(
-        Function() New Text.RegularExpressions.Regex(
+            }.Select(Function(c) If(TypeOf c Is String, c, Text.RegularExpressions.Regex.Escape(c.Name))).ToArray))
+    Private HeaderTextMC780AN As Text.RegularExpressions.Regex =
+        New Text.RegularExpressions.Regex(
             String.Join(",", {
                 SDModel, SDId, SDStatus, SDContactCondition, SDMDate, SDMTime, SDBodyType, SDGender, SDAge, SDHeight, SDTare, SDWeight, SDFatPer, SDFatMass, SDFfm,
                 SDMuscleMass, SDMuscleScore, SDBoneMass, SDTbwMass, SDTbwPer, SDIcw, SDEcw, SDEcwPer, SDBmi, SDStdWeight, SDObesity, SDStdFatPer, SDStdMuscleMass, SDVfr, SDLegPoint, SDBmrKc, SDBmrKjMC780AN, SDBmrLevel, SDMetaAge, SDBalArm, SDBalLeg, SDAthPoint, SDGoalFatPer, SDGoalWeight, $"({SDGoalFatMass.Name}|{SDGoalFatMassMC780AN.Name})", SDGoalDifFatMass,
@@ -1029,9 +1029,9 @@ Public Class Common
                 SDLbdPhaseMC780AN, SDRlgPhaseMC780AN, SDLlgPhaseMC780AN, SDRamPhaseMC780AN, SDLamPhaseMC780AN, SDBlgPhaseMC780AN, SDRbdPhase,
                 SDSarcopeniaObesityZenshinKinnikuRyoDivSquareH, SDSarcopeniaObesityZenshinKinnikuRyoDivTaijyu, SDSarcopeniaObesityShishiKinnikuRyoDivSquareH, SDSarcopeniaObesityShishiKinnikuRyoDivTaijyu, SDAdroitnessScore,
                 SDCheckSum, SDUserName, SDGsOn, SDDummy1, SDDummy2, SDDummy3, SDDummy4, SDDummy5
-            }.Select(Function(c) If(TypeOf c Is String, c, Text.RegularExpressions.Regex.Escape(c.Name))).ToArray))).Value
-    Private HeaderTextMC780MANJ As Text.RegularExpressions.Regex = New Lazy(Of Text.RegularExpressions.Regex)(
-        Function() New Text.RegularExpressions.Regex(
+            }.Select(Function(c) If(TypeOf c Is String, c, Text.RegularExpressions.Regex.Escape(c.Name))).ToArray))
+    Private HeaderTextMC780MANJ As Text.RegularExpressions.Regex =
+        New Text.RegularExpressions.Regex(
             String.Join(",", {
                 SDModel, SDId, SDStatus, SDContactCondition, SDMDate, SDMTime, SDBodyType, SDBodyType2, SDGender, SDAge, SDHeight, SDTare, SDWeight, SDFatPer, SDFatMass, SDFfm,
                 SDMuscleMass, SDMuscleScore, SDBoneMass, SDTbwMass, SDTbwPer, SDIcw, SDEcw, SDEcwPer, SDBmi, SDStdWeight, SDObesity, SDStdFatPer, SDStdMuscleMass, SDVfr, SDLegPoint, SDBmrKc, SDBmrKjMC780AN, SDBmrLevel, SDMetaAge, SDBalArm, SDBalLeg, SDProtein, SDAthPoint, SDGoalFatPer, SDGoalWeight, $"({SDGoalFatMass.Name}|{SDGoalFatMassMC780AN.Name})", SDGoalDifFatMass,
@@ -1048,7 +1048,7 @@ Public Class Common
                 SDLbdPhaseMC780AN, SDRlgPhaseMC780AN, SDLlgPhaseMC780AN, SDRamPhaseMC780AN, SDLamPhaseMC780AN, SDBlgPhaseMC780AN, SDRbdPhase,
                 SDSarcopeniaObesityZenshinKinnikuRyoDivSquareH, SDSarcopeniaObesityZenshinKinnikuRyoDivTaijyu, SDSarcopeniaObesityShishiKinnikuRyoDivSquareH, SDSarcopeniaObesityShishiKinnikuRyoDivTaijyu, SDAdroitnessScore,
                 SDCheckSum, SDUserName, SDGsOn, SDDummy1, SDDummy2, SDDummy3, SDDummy4, SDDummy5
-            }.Select(Function(c) If(TypeOf c Is String, c, Text.RegularExpressions.Regex.Escape(c.Name))).ToArray))).Value
+            }.Select(Function(c) If(TypeOf c Is String, c, Text.RegularExpressions.Regex.Escape(c.Name))).ToArray))
 
     Private Function ValidateSDDataHeaderColumnName(ByVal line As String) As Boolean
         Return HeaderTextMC780MANJ.IsMatch(line) OrElse HeaderTextMC780AN.IsMatch(line) OrElse HeaderTextMC780A.IsMatch(line)

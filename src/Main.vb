@@ -53,7 +53,7 @@ Public Class Main
     Private Sub btnClick(sender As Object, e As EventArgs) Handles btnEnd.Click, btnImportFolder.Click, btnImportFile.Click
         Try
             'ボタンクリック_共通処理
-            CommonButtonClick(sender.Name.ToString)
+            CommonButtonClick(sender.Name)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
@@ -176,7 +176,7 @@ Public Class Main
                                 '''ディレクティブSt
                                 grpProc.Visible = True
                                 StrProcFileName = fiTarget.Name
-                                LngProcAllNum += dtbCsv.Rows.Count.ToString
+                                LngProcAllNum += dtbCsv.Rows.Count
                                 ModifyGroupProc()
                                 '''ディレクティブEd
                                 If ExecProcSDData(dtbCsv) = False Then
@@ -244,7 +244,7 @@ Public Class Main
                             '''ディレクティブSt
                             grpProc.Visible = True
                             StrProcFileName = ofd.SafeFileName
-                            LngProcAllNum = dtbCsv.Rows.Count.ToString
+                            LngProcAllNum = dtbCsv.Rows.Count
                             ModifyGroupProc()
                             '''ディレクティブEd
                             If ExecProcSDData(dtbCsv) = False Then
