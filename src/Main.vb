@@ -33,7 +33,7 @@ Public Class Main
             CommonFormSet()
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
         End Try
     End Sub
@@ -55,7 +55,7 @@ Public Class Main
             'ボタンクリック_共通処理
             CommonButtonClick(sender.Name)
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
         End Try
     End Sub
@@ -72,7 +72,7 @@ Public Class Main
         'グループ処理初期化
         InitGroupProc()
 
-        lblVersion.Text = "ver 1.2.2"
+        lblVersion.Text = Common.DEFVERSION
 
     End Sub
 
@@ -84,15 +84,15 @@ Public Class Main
     Private Sub CommonButtonClick(strName As String)
 
         Select Case strName
-            Case "btnImportFile"
+            Case Common.DEFBTNIMPFILE
                 '定義情報取込処理実行
                 ExecProcFile()
 
-            Case "btnImportFolder"
+            Case Common.DEFBTNIMPFOLDER
                 '定義情報取込処理(Folder一括)実行
                 ExecProcFolder()
 
-            Case "btnEnd"
+            Case Common.DEFBTNEND
                 Me.Close()
 
         End Select
@@ -156,7 +156,7 @@ Public Class Main
 
                 'Get In Shapeデータが存在するか確認する
                 If ClsCommon.isExistGisFile() = False Then
-                    MessageBox.Show("Get In Shapeのデータが存在しません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Common.DEFERRMSG01, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 Else
 
@@ -166,12 +166,12 @@ Public Class Main
                         '選択フォルダ内のcsvファイルを追加
                         dtbCsv = ClsCommon.ReadCsvFile(System.IO.Path.Combine(ofd.SelectedPath, fiTarget.Name), lngErrorPos)
 
-                        If lngErrorPos <> 177 Then
-                            MessageBox.Show("読込中のデータのフォーマットが正しくありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        If lngErrorPos <> Common.SDClmCount Then
+                            MessageBox.Show(Common.DEFERRMSG02, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Else
                             ''SD→gis変換
                             If dtbCsv.Rows.Count < 1 Then
-                                MessageBox.Show("読み込んだファイルにデータが存在しません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                MessageBox.Show(Common.DEFERRMSG03, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Else
                                 '''ディレクティブSt
                                 grpProc.Visible = True
@@ -180,18 +180,18 @@ Public Class Main
                                 ModifyGroupProc()
                                 '''ディレクティブEd
                                 If ExecProcSDData(dtbCsv) = False Then
-                                    MessageBox.Show(StrErrMessage, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    MessageBox.Show(StrErrMessage, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 End If
                             End If
                         End If
                     Next
 
-                    MessageBox.Show("データを登録しました。", "確認", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show(Common.DEFSUCMSG01, Common.DEFDSPSUCCESS, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 End If
 
             Catch ex As Exception
-                MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(ex.Message, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 InitGroupProc()
             End Try
@@ -228,18 +228,18 @@ Public Class Main
 
                 '取込ファイルが存在するか確認する
                 If ClsCommon.isExistGisFile() = False Then
-                    MessageBox.Show("Get In Shapeのデータが存在しません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Common.DEFERRMSG01, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
 
                     'csvファイル読込処理
                     dtbCsv = ClsCommon.ReadCsvFile(ofd.FileName, lngHeader)
 
-                    If lngHeader <> 177 Then
-                        MessageBox.Show("読込中のデータのフォーマットが正しくありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    If lngHeader <> Common.SDClmCount Then
+                        MessageBox.Show(Common.DEFERRMSG02, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
                         ''SD→gis変換
                         If dtbCsv.Rows.Count < 1 Then
-                            MessageBox.Show("読み込んだファイルにデータが存在しません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            MessageBox.Show(Common.DEFERRMSG03, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Else
                             '''ディレクティブSt
                             grpProc.Visible = True
@@ -248,15 +248,15 @@ Public Class Main
                             ModifyGroupProc()
                             '''ディレクティブEd
                             If ExecProcSDData(dtbCsv) = False Then
-                                MessageBox.Show(StrErrMessage, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                MessageBox.Show(StrErrMessage, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Else
-                                MessageBox.Show("データを登録しました。", "確認", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                MessageBox.Show(Common.DEFSUCMSG01, Common.DEFDSPSUCCESS, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         End If
                     End If
                 End If
             Catch ex As Exception
-                MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(ex.Message, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 InitGroupProc()                                                     'グループボックス初期化処理
             End Try
@@ -327,10 +327,10 @@ Public Class Main
             lngWk = strSdId.Length
 
             'gis会員IDは16桁の為後ろから16桁以内の数値を抜き出す
-            If lngWk > 16 Then
-                strSdId = strSdId.Substring(lngWk - 16)
-            ElseIf lngWk < 16 Then
-                strSdId = strSdId.PadLeft(16, "0"c)
+            If lngWk > Common.MAXIDLENGTH Then
+                strSdId = strSdId.Substring(lngWk - Common.MAXIDLENGTH)
+            ElseIf lngWk < Common.MAXIDLENGTH Then
+                strSdId = strSdId.PadLeft(Common.MAXIDLENGTH, "0"c)
             End If
 
             '体脂肪のデータがない場合は取込対象外とする
@@ -340,8 +340,8 @@ Public Class Main
                 If IsGuestId(strSdId) = False Then
                     'gimテーブルの存在チェックを分岐
                     Dim conditionMember As String = String.Empty
-                    If strSdId.Substring(0, 6).Equals("000000") Then
-                        conditionMember = ClsCommon.GMId.Name & " = '" & strSdId.Replace("'", "''") & "' OR " & ClsCommon.GMId.Name & " = '" & strSdId.Substring(6).Replace("'", "''") & "'"
+                    If strSdId.Substring(0, Common.TOP190IDNUM).Equals(Common.TOP190ID) Then
+                        conditionMember = ClsCommon.GMId.Name & " = '" & strSdId.Replace("'", "''") & "' OR " & ClsCommon.GMId.Name & " = '" & strSdId.Substring(Common.TOP190IDNUM).Replace("'", "''") & "'"
                     Else
                         conditionMember = ClsCommon.GMId.Name & " = '" & strSdId.Replace("'", "''") & "'"
                     End If
@@ -411,10 +411,10 @@ Public Class Main
         blnResult = DeleteOverMeasureData()
 
         If blnResult = False Then
-            StrErrMessage = "超過データ削除中にエラーが発生しました。"
+            StrErrMessage = Common.DEFERRMSG05
         ElseIf AryModifyId.Count = 0 Then
             blnResult = False
-            StrErrMessage = "登録可能な体組成測定データが存在しません。"
+            StrErrMessage = Common.DEFERRMSG04
         Else
             blnResult = True
         End If
@@ -464,7 +464,7 @@ Public Class Main
         'すでに仮テーブルに使用されているか調査
         If AryModifyId.Count > 0 Then
 
-            If strId.Substring(0, 6).Equals("000000") Then
+            If strId.Substring(0, Common.TOP190IDNUM).Equals(Common.TOP190ID) Then
                 blnIsGuestId = True
             Else
                 blnIsGuestId = False
@@ -472,9 +472,9 @@ Public Class Main
 
             For lngCursor = 0 To AryModifyId.Count - 1
                 '先頭0パディング16桁にしている為、"000000**********"パターンの場合を考慮
-                If AryModifyId(lngCursor).ToString.Length = 10 Then
+                If AryModifyId(lngCursor).ToString.Length = Common.MAX190IDLENGTH Then
                     If blnIsGuestId Then
-                        If AryModifyId(lngCursor).Equals(strId.Substring(6)) Then
+                        If AryModifyId(lngCursor).Equals(strId.Substring(Common.TOP190IDNUM)) Then
                             LngAddPos = lngCursor
                             blnResult = True
                             Exit For
@@ -512,7 +512,7 @@ Public Class Main
 
         For lngCursor = 0 To (dtbGisMember.Rows.Count - 1)
             '会員マスタに該当IDがあるか
-            If CStr(dtbGisMember.Rows(lngCursor).Item(ClsCommon.GMId.Name).PadLeft(16, "0")).Equals(strId) Then
+            If CStr(dtbGisMember.Rows(lngCursor).Item(ClsCommon.GMId.Name).PadLeft(Common.MAXIDLENGTH, "0")).Equals(strId) Then
                 blnResult = True
                 strGisId = dtbGisMember.Rows(lngCursor).Item(ClsCommon.GMId.Name)
                 Exit For
@@ -584,7 +584,7 @@ Public Class Main
 
         Try
 
-            For intCursor = 0 To 13
+            For intCursor = 0 To Common.GMClmCount - 1
 
                 drwGisMember(intCursor) = String.Empty
 
@@ -592,12 +592,12 @@ Public Class Main
 
             '誕生日計算　登録日付の年－年齢－1/1と仮定する
             lngBirthYear = DateTime.Now.Year - Int32.Parse(drwSDData(ClsCommon.SDAge.Name))
-            strBirthDay = lngBirthYear.ToString & "/01/01"
+            strBirthDay = lngBirthYear.ToString & Common.DEFGISBIRTHMD
 
             drwGisMember(ClsCommon.GMId.No) = strId
             drwGisMember(ClsCommon.GMName.No) = drwSDData(ClsCommon.SDId.Name)
             drwGisMember(ClsCommon.GMKana.No) = String.Empty
-            drwGisMember(ClsCommon.GMPass.No) = "1"
+            drwGisMember(ClsCommon.GMPass.No) = Common.DEFGISMEMBERPASS
             drwGisMember(ClsCommon.GMBirthday.No) = strBirthDay
             drwGisMember(ClsCommon.GMGender.No) = drwSDData(ClsCommon.SDGender.Name)
             drwGisMember(ClsCommon.GMBodyType.No) = drwSDData(ClsCommon.SDBodyType.Name)
@@ -643,7 +643,7 @@ Public Class Main
 
         Try
 
-            For intCursor = 0 To 200
+            For intCursor = 0 To Common.GIClmCount - 1
 
                 drwGisMeasure(intCursor) = String.Empty
 
@@ -702,12 +702,12 @@ Public Class Main
         Try
 
             For lngCursorModify = 0 To Me.AryModifyIdCount.Count - 1
-                If Me.AryModifyIdCount(lngCursorModify) > 999 Then
+                If Me.AryModifyIdCount(lngCursorModify) > Common.MAXMEASURENUM Then
                     'idカラムの文字列をcount分行う
                     strIdModify = Me.AryModifyId(lngCursorModify)
                     Dim indexArray As Long
 
-                    indexArray = Me.AryModifyIdCount(lngCursorModify) - 999
+                    indexArray = Me.AryModifyIdCount(lngCursorModify) - Common.MAXMEASURENUM
 
                     'ディレクティブSt
                     strCndGisId = ClsCommon.GMId.Name & " = '" & strIdModify.Replace("'", "''") & "'"
