@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
@@ -37,12 +38,13 @@ Public Class MainTests
     ''' <summary>
     ''' One SD row: each field holds its column number, but the ID, the measured date and time and 体脂肪率
     ''' </summary>
-    Private Function Row(id As String, time As String, Optional fatPer As String = "20.5") As String
-        Dim fields() As String = Header.Split(","c).Select(Function(name, i) i.ToString).ToArray
-        fields(Common.SDId.No) = id
-        fields(Common.SDMDate.No) = "2025/01/01"
-        fields(Common.SDMTime.No) = time
-        fields(Common.SDFatPer.No) = fatPer
+    Private Function Row(id As String, time As String, Optional fatPer As String = "20.5", Optional layout As String = Nothing) As String
+        Dim names() As String = If(layout, Header).Split(","c)
+        Dim fields() As String = names.Select(Function(name, i) i.ToString).ToArray
+        fields(Array.IndexOf(names, Common.SDId.Name)) = id
+        fields(Array.IndexOf(names, Common.SDMDate.Name)) = "2025/01/01"
+        fields(Array.IndexOf(names, Common.SDMTime.Name)) = time
+        fields(Array.IndexOf(names, Common.SDFatPer.Name)) = fatPer
         Return String.Join(",", fields)
     End Function
 
@@ -93,6 +95,27 @@ Public Class MainTests
         Assert.Equal("20.5", measure(Common.GIFatPer.Name))
         Assert.Equal(Common.SDWeight.No.ToString, measure(Common.GIWeight.Name))
         Assert.Equal(Common.SDBodyType2.No.ToString, measure(Common.GIBodyType2.Name))
+    End Sub
+
+    ''' <summary>
+    ''' The layout without CC, body type 2, protein, the right half body and the sarcopenia columns names its
+    ''' impedances R(1kHz) and its phases 位相差(左半身), not R1 and 位相差-左半身
+    ''' </summary>
+    <Fact>
+    Public Sub ImportFileMapsTheLayoutWithKHzNames()
+        Dim dropped As New HashSet(Of String) From {"CC", "体型2", "タンパク質量", "位相差-右半身", "MM-H2", "MM-BW", "ASM-H2", "ASM-BW", "ALM"}
+        Dim names As New List(Of String)
+        For Each name As String In Header.Split(","c).Where(Function(n) Not dropped.Contains(n) AndAlso Not n.StartsWith("右半身"))
+            name = Regex.Replace(Regex.Replace(name, "^(.+[RX])(\d+)$", "$1($2kHz)"), "^位相差-(.+)$", "位相差($1)")
+            names.Add(If(name = Common.SDBmrKc.Name AndAlso names.Contains(name), Common.SDBmrKj.Name, name))
+        Next
+        Dim layout As String = String.Join(",", names)
+
+        Assert.True(Import(WriteCsv("khz.csv", layout, Row("1001", "06:00", layout:=layout))))
+
+        Dim measure As DataRow = Common.GetMeasureData("").Rows(0)
+        Assert.Equal(names.IndexOf(Common.SDLbdR1.Name).ToString, measure(Common.GILbdR1.Name))
+        Assert.Equal(names.IndexOf(Common.SDBlgPhase.Name).ToString, measure(Common.GIBlgPhase.Name))
     End Sub
 
     <Fact>
