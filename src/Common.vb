@@ -28,7 +28,7 @@ Public Class Common
     Public GIMemberFile As String = System.IO.Path.Combine(GetDataPath, "KAIIN.dat")
     Public GIMeasureFile As String = System.IO.Path.Combine(GetDataPath, "SOKUTEI.dat")
 
-#Region " Super Dataヘッダカラム "
+#Region " SDデータヘッダカラム "
     Public Class Column
         Private PShtNo As Short
         Private PStrName As String
@@ -587,35 +587,35 @@ Public Class Common
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CreateMemberData() As DataTable
-        Dim dtbSokutei As New DataTable
+        Dim dtbMember As New DataTable
         Dim dtbFromFile As New DataTable
 
         '会員ファイル生成（フィールドを作成しスキーマを生成しておく）
-        dtbSokutei.CaseSensitive = True
-        dtbSokutei.Columns.Add(GMId.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMName.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMKana.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMPass.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMBirthday.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMGender.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMBodyType.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMHeight.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMChildBirth.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMPregWeight.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMAddDate.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMAddTime.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMUpDate.Name, Type.GetType("System.String"))
-        dtbSokutei.Columns.Add(GMUpTime.Name, Type.GetType("System.String"))
-        dtbSokutei.PrimaryKey = New DataColumn() {dtbSokutei.Columns(GMId.No)}
+        dtbMember.CaseSensitive = True
+        dtbMember.Columns.Add(GMId.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMName.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMKana.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMPass.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMBirthday.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMGender.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMBodyType.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMHeight.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMChildBirth.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMPregWeight.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMAddDate.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMAddTime.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMUpDate.Name, Type.GetType("System.String"))
+        dtbMember.Columns.Add(GMUpTime.Name, Type.GetType("System.String"))
+        dtbMember.PrimaryKey = New DataColumn() {dtbMember.Columns(GMId.No)}
 
         'ファイル読み込み
         dtbFromFile = ReadCryptFile(GIMemberFile)
 
-        For Each drwSokutei As DataRow In dtbFromFile.Rows
+        For Each drwMember As DataRow In dtbFromFile.Rows
             System.Windows.Forms.Application.DoEvents()
-            dtbSokutei.ImportRow(drwSokutei)
+            dtbMember.ImportRow(drwMember)
         Next
-        Return dtbSokutei
+        Return dtbMember
 
     End Function
 
@@ -638,9 +638,9 @@ Public Class Common
 
         dtbSelectData = dtbMasterData.Clone
 
-        For Each drwSokuteiData As DataRow In drwResult
+        For Each drwMemberData As DataRow In drwResult
             System.Windows.Forms.Application.DoEvents()
-            dtbSelectData.ImportRow(drwSokuteiData)
+            dtbSelectData.ImportRow(drwMemberData)
         Next
         Return dtbSelectData
 
@@ -660,14 +660,14 @@ Public Class Common
 
 
     Public Function DeleteMember(ByVal strDeleteID As String) As Boolean
-        Dim dtbSokutei As New DataTable
-        Dim insertRow As DataRow
-        dtbSokutei = CreateMemberData()
+        Dim dtbMember As New DataTable
+        Dim drwDelete As DataRow
+        dtbMember = CreateMemberData()
 
-        insertRow = dtbSokutei.Rows.Find(strDeleteID)
-        insertRow.Delete()
+        drwDelete = dtbMember.Rows.Find(strDeleteID)
+        drwDelete.Delete()
 
-        Return WriteOverCryptFile(dtbSokutei, GIMemberFile)
+        Return WriteOverCryptFile(dtbMember, GIMemberFile)
     End Function
 
 #End Region
@@ -1214,18 +1214,18 @@ Public Class Common
 
     Private Function EncodeCryptString(ByRef strData As String, Optional ByVal intCodePage As Integer = 0) As String
         Dim strResult As String
-        Dim bolStr As Byte()
+        Dim bytData As Byte()
         Dim i As Integer
-        Dim bolTmp As Byte
+        Dim bytTmp As Byte
 
-        bolStr = System.Text.Encoding.GetEncoding(intCodePage).GetBytes(strData)
-        For i = 0 To bolStr.Length - 2 Step 2
-            bolTmp = bolStr(i)
-            bolStr(i) = bolStr(i + 1)
-            bolStr(i + 1) = bolTmp
+        bytData = System.Text.Encoding.GetEncoding(intCodePage).GetBytes(strData)
+        For i = 0 To bytData.Length - 2 Step 2
+            bytTmp = bytData(i)
+            bytData(i) = bytData(i + 1)
+            bytData(i + 1) = bytTmp
         Next
 
-        strResult = Convert.ToBase64String(bolStr)
+        strResult = Convert.ToBase64String(bytData)
 
         Return strResult
 
@@ -1233,18 +1233,18 @@ Public Class Common
 
     Private Function DecodeCryptString(ByRef strData As String, Optional ByVal intCodePage As Integer = 0) As String
         Dim strResult As String
-        Dim bolBytes As Byte()
+        Dim bytData As Byte()
         Dim i As Integer
-        Dim bolTmp As Byte
+        Dim bytTmp As Byte
 
-        bolBytes = Convert.FromBase64String(strData)
-        For i = 0 To bolBytes.Length - 2 Step 2
-            bolTmp = bolBytes(i)
-            bolBytes(i) = bolBytes(i + 1)
-            bolBytes(i + 1) = bolTmp
+        bytData = Convert.FromBase64String(strData)
+        For i = 0 To bytData.Length - 2 Step 2
+            bytTmp = bytData(i)
+            bytData(i) = bytData(i + 1)
+            bytData(i + 1) = bytTmp
         Next
 
-        strResult = System.Text.Encoding.GetEncoding(intCodePage).GetString(bolBytes)
+        strResult = System.Text.Encoding.GetEncoding(intCodePage).GetString(bytData)
 
         Return strResult
 

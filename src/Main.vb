@@ -136,12 +136,12 @@ Public Class Main
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ExecProcFolder()
-        Dim ofd As New FolderBrowserDialog
+        Dim fbd As New FolderBrowserDialog
         Dim fiTarget As IO.FileInfo
-        Dim lngErrorPos As Long
+        Dim lngHeader As Long
         Dim dtbCsv As DataTable
 
-        lngErrorPos = 0
+        lngHeader = 0
 
 
         dtbCsv = New DataTable
@@ -150,7 +150,7 @@ Public Class Main
         Me.StrErrMessage = String.Empty
         Me.LngAddPos = 0
 
-        If ofd.ShowDialog = DialogResult.OK Then
+        If fbd.ShowDialog = DialogResult.OK Then
 
             Try
 
@@ -161,12 +161,12 @@ Public Class Main
                 Else
 
                     Dim diWk As DirectoryInfo
-                    diWk = New DirectoryInfo(ofd.SelectedPath)
+                    diWk = New DirectoryInfo(fbd.SelectedPath)
                     For Each fiTarget In diWk.GetFiles("*.csv")
                         '選択フォルダ内のcsvファイルを追加
-                        dtbCsv = ClsCommon.ReadCsvFile(System.IO.Path.Combine(ofd.SelectedPath, fiTarget.Name), lngErrorPos)
+                        dtbCsv = ClsCommon.ReadCsvFile(System.IO.Path.Combine(fbd.SelectedPath, fiTarget.Name), lngHeader)
 
-                        If lngErrorPos <> Common.SDClmCount Then
+                        If lngHeader <> Common.SDClmCount Then
                             MessageBox.Show(Common.DEFERRMSG02, Common.DEFDSPERROR, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Else
                             ''SD→gis変換
@@ -311,7 +311,7 @@ Public Class Main
 
         Dim dictColumns As IDictionary(Of String, Common.Column) = columnPairs.ToDictionary(Function(p) p.Item2.Name, Function(p) p.Item1)
 
-        Dim result As IList(Of Tuple(Of Short, Short)) =
+        Dim indexPairs As IList(Of Tuple(Of Short, Short)) =
                     dtbCsv.Columns.OfType(Of DataColumn).Select(Function(dc, i) New With {.Column = dc, .Index = i}) _
                     .Where(Function(p) dictColumns.ContainsKey(p.Column.ColumnName)) _
                     .Select(Function(p) New Tuple(Of Short, Short)(dictColumns.Item(p.Column.ColumnName).No, CShort(p.Index))) _
@@ -361,7 +361,7 @@ Public Class Main
                     If IsExistModifyTableId(strSdId) Then
                         If IsExistGisMeasureDate(strMeasuredDate, strMeasuredTime, dtbExistMeasure) Then
                             blnResult = False
-                        ElseIf AddGisMeasureFromSDData(strSdId, drwMeasure, drwSdRow, result) Then
+                        ElseIf AddGisMeasureFromSDData(strSdId, drwMeasure, drwSdRow, indexPairs) Then
                             '測定テーブルに該当データがなかった時、測定データテーブルに新規追加
                             '仮テーブル該当データの追加数をカウントアップ
                             AryModifyIdCount(LngAddPos) += 1
@@ -390,7 +390,7 @@ Public Class Main
                                 AryModifyIdCount.Add(1)
 
                                 '測定データテーブルに新規追加
-                                blnResult = AddGisMeasureFromSDData(strSdId, drwMeasure, drwSdRow, result)
+                                blnResult = AddGisMeasureFromSDData(strSdId, drwMeasure, drwSdRow, indexPairs)
                             End If
                         End If
 
@@ -458,22 +458,22 @@ Public Class Main
     Private Function IsExistModifyTableId(strId As String) As Boolean
 
         Dim blnResult As Boolean = False
-        Dim blnIsGuestId As Boolean = False
+        Dim blnIsTop190Id As Boolean = False
         Dim lngCursor As Long = 0
 
         'すでに仮テーブルに使用されているか調査
         If AryModifyId.Count > 0 Then
 
             If strId.Substring(0, Common.TOP190IDNUM).Equals(Common.TOP190ID) Then
-                blnIsGuestId = True
+                blnIsTop190Id = True
             Else
-                blnIsGuestId = False
+                blnIsTop190Id = False
             End If
 
             For lngCursor = 0 To AryModifyId.Count - 1
                 '先頭0パディング16桁にしている為、"000000**********"パターンの場合を考慮
                 If AryModifyId(lngCursor).ToString.Length = Common.MAX190IDLENGTH Then
-                    If blnIsGuestId Then
+                    If blnIsTop190Id Then
                         If AryModifyId(lngCursor).Equals(strId.Substring(Common.TOP190IDNUM)) Then
                             LngAddPos = lngCursor
                             blnResult = True
@@ -630,7 +630,7 @@ Public Class Main
     ''' <param name="drwSDData">登録元となるsdデータの行</param>
     ''' <returns>True:登録成功／False:登録失敗</returns>
     ''' <remarks></remarks>
-    Private Function AddGisMeasureFromSDData(strId As String, drwGisMeasure As DataRow, drwSDData As DataRow, pairList As IEnumerable(Of Tuple(Of Short, Short))) As Boolean
+    Private Function AddGisMeasureFromSDData(strId As String, drwGisMeasure As DataRow, drwSDData As DataRow, indexPairs As IEnumerable(Of Tuple(Of Short, Short))) As Boolean
         Dim blnResult As Boolean
         Dim intCursor As Short
         Dim dtMeasuredDate As DateTime
@@ -658,7 +658,7 @@ Public Class Main
             drwGisMeasure(ClsCommon.GIMTime.No) = dtMeasuredTime.ToString("HH:mm")
             drwGisMeasure(ClsCommon.GISokuteiLongDate.No) = dtMeasuredDate.ToString("yyyy/MM/dd")
 
-            For Each item In pairList
+            For Each item In indexPairs
                 If Not ignoreColumnList.Contains(item.Item1) Then
                     drwGisMeasure(item.Item1) = drwSDData(item.Item2)
                 End If
@@ -705,9 +705,9 @@ Public Class Main
                 If Me.AryModifyIdCount(lngCursorModify) > Common.MAXMEASURENUM Then
                     'idカラムの文字列をcount分行う
                     strIdModify = Me.AryModifyId(lngCursorModify)
-                    Dim indexArray As Long
+                    Dim lngOverNum As Long
 
-                    indexArray = Me.AryModifyIdCount(lngCursorModify) - Common.MAXMEASURENUM
+                    lngOverNum = Me.AryModifyIdCount(lngCursorModify) - Common.MAXMEASURENUM
 
                     'ディレクティブSt
                     strCndGisId = ClsCommon.GMId.Name & " = '" & strIdModify.Replace("'", "''") & "'"
@@ -715,7 +715,7 @@ Public Class Main
                     dtbMeasure = ClsCommon.GetMeasureData(strCndGisId, strKey)
                     'ディレクティブEd
 
-                    For lngCursorMeasured = 1 To indexArray
+                    For lngCursorMeasured = 1 To lngOverNum
                         'データ行数を超えないか
                         If (lngLimit + lngCursorMeasured) < dtbMeasure.Rows.Count Then
                             strDateModify = dtbMeasure.Rows(lngLimit + lngCursorMeasured).Item(ClsCommon.GIMDate.No)
